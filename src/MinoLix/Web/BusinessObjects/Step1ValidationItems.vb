@@ -1,0 +1,5 @@
+Namespace MinoLix.Web.BusinessObjects
+    Public Class Step1ValidationItems
+        Public Property Vaid As Integer
+    End Class
+End Namespace
