@@ -49,6 +49,7 @@ start)
 test)
     port=$(free_port)
     serve "$port"
+    for i in $(seq 60); do curl -sf -o /dev/null "http://127.0.0.1:$port/mobile/CydeTec/user/survey3.aspx" && break; sleep 1; done
     SITE_URL="http://127.0.0.1:$port" dotnet test "$root/tests" -nologo ;;
 *)
     sed -n '4,5p' "$0"; exit 2 ;;
