@@ -6,7 +6,7 @@
 set -e
 root=$(cd "$(dirname "$0")" && pwd)
 run=$(mktemp -d)
-trap 'kill $(jobs -p) 2>/dev/null; rm -rf "$run"' EXIT
+trap 'kill $(jobs -p) 2>/dev/null; wait; rm -rf "$run"' EXIT
 dotnet build "$root/src/App.vbproj" -nologo -v q
 
 free_port() {
