@@ -65,7 +65,9 @@ Namespace MinoLix.Web.Services
 
         ' Nothing when the service holds no such cart.
         Public Function LoadSavedData(ByVal cartID As Integer) As BusinessObjects.Step1Values
-            Return Change(Function(state) state.Carts.Find(Function(c) c.CartID = cartID))
+            SyncLock Gate
+                Return Stored().Carts.Find(Function(c) c.CartID = cartID)
+            End SyncLock
         End Function
 
         Private Shared ReadOnly Property Data As XElement
@@ -85,21 +87,30 @@ Namespace MinoLix.Web.Services
                 New BusinessObjects.GenericListItem With {.Value = g.Key, .Text = g.First().Attribute(text).Value}).ToList()
         End Function
 
-        ' Reads the stored state, lets work change it, and writes it back, one call at a time.
+        Private Shared ReadOnly Property StateFile As String
+            Get
+                Return Path.Combine(SiteFolder, "App_Data", "service-state.xml")
+            End Get
+        End Property
+
+        Private Shared ReadOnly Serializer As New System.Xml.Serialization.XmlSerializer(GetType(State))
+
+        ' The state as stored; empty before the first change.
+        Private Shared Function Stored() As State
+            If Not File.Exists(StateFile) Then Return New State
+            Using reader As Stream = File.OpenRead(StateFile)
+                Return CType(Serializer.Deserialize(reader), State)
+            End Using
+        End Function
+
+        ' Lets work change the stored state and writes it back, one call at a time.
         Private Shared Function Change(Of T)(ByVal work As Func(Of State, T)) As T
             SyncLock Gate
-                Dim stateFile As String = Path.Combine(SiteFolder, "App_Data", "service-state.xml")
-                Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(State))
-                Dim state As New State
-                If File.Exists(stateFile) Then
-                    Using reader As Stream = File.OpenRead(stateFile)
-                        state = CType(serializer.Deserialize(reader), State)
-                    End Using
-                End If
+                Dim state As State = Stored()
                 Dim result As T = work(state)
-                Directory.CreateDirectory(Path.GetDirectoryName(stateFile))
-                Using writer As Stream = File.Create(stateFile)
-                    serializer.Serialize(writer, state)
+                Directory.CreateDirectory(Path.GetDirectoryName(StateFile))
+                Using writer As Stream = File.Create(StateFile)
+                    Serializer.Serialize(writer, state)
                 End Using
                 Return result
             End SyncLock
