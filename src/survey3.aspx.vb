@@ -358,9 +358,9 @@ Public Partial Class mobile_CydeTec_user_survey3
 
         ' Request.Browser.Cookies reports whether the browser supports cookies, not whether the
         ' "survey" cookie exists. If cookies are supported but the cookie is absent, answers 1 to
-        ' 11 are left out entirely and only question 12 is saved. The session branch is used only
-        ' for browsers without cookie support.
-        If Request.Browser.Cookies = True Then
+        ' 11 are read from the session when it holds them; only with neither is question 12 saved
+        ' alone.
+        If Request.Browser.Cookies = True AndAlso (Not Request.Cookies("survey") Is Nothing OrElse Session("vyear") Is Nothing) Then
             Dim surveyCookie As HttpCookie = Request.Cookies("survey")
             If Not surveyCookie Is Nothing Then
                 ' Question numbers 1 to 11 are tied to fixed keys here and in the session branch

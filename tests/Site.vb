@@ -32,8 +32,8 @@ Public Module Site
     End Function
 End Module
 
-' A browser with cookies (the survey cookie among them) that shows each redirect instead of
-' following it.
+' A browser with cookies (the survey cookie among them unless told otherwise) that shows each
+' redirect instead of following it.
 Public Class Visitor
     Public Const Cookie As String = "vyear=2023&vmake=1&vmodel=12&hasmich=1&expect=2&vehicles=3&age=4&years=5&tires=6&brand=7&hear=8"
     Public Shared ReadOnly CookieAnswers As String() = {"1:2023", "2:1", "3:12", "4:1", "5:2", "6:3", "7:4", "8:5", "9:6", "10:7", "11:8"}
@@ -41,9 +41,9 @@ Public Class Visitor
     Private path As String
     Private fields As List(Of KeyValuePair(Of String, String))
 
-    Public Sub New()
+    Public Sub New(Optional ByVal surveyCookie As Boolean = True)
         Dim cookies As New Net.CookieContainer
-        cookies.Add(New Uri(Url), New Net.Cookie("survey", Cookie))
+        If surveyCookie Then cookies.Add(New Uri(Url), New Net.Cookie("survey", Cookie))
         client = New HttpClient(New HttpClientHandler With {.CookieContainer = cookies, .AllowAutoRedirect = False})
         client.DefaultRequestHeaders.UserAgent.ParseAdd("Mozilla/5.0 (X11; Linux x86_64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/156.0.0.0 Safari/537.36")
     End Sub

@@ -25,6 +25,15 @@ Public Class SurveyPageTests
     End Sub
 
     <Fact>
+    Public Sub NextWithoutTheSurveyCookieSavesTheAnswersKeptInTheSession()
+        Dim visitor As New Visitor(False)
+        visitor.Open("/mobile/CydeTec/user/survey2.aspx?" & Visitor.Cookie)
+        visitor.Open(Survey)
+        visitor.Post(False, "cblFactors$0=121", "btnNext=Next")
+        Assert.Equal(Visitor.CookieAnswers.Concat({"12:121"}), Answers(State().Carts.Last()))
+    End Sub
+
+    <Fact>
     Public Sub NextFromTheUpdatePanelWithNothingTickedSavesMinusOneAndRedirects()
         Dim visitor As New Visitor
         visitor.Open(Survey)

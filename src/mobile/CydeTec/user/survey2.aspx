@@ -1,0 +1,1 @@
+../../../../stubs/survey2.aspx
