@@ -96,22 +96,26 @@ Namespace MinoLix.Web.Services
         Private Shared ReadOnly Serializer As New System.Xml.Serialization.XmlSerializer(GetType(State))
 
         ' The state as stored; empty before the first change.
-        Private Shared Function Stored() As State
+        Public Shared Function Stored() As State
             If Not File.Exists(StateFile) Then Return New State
             Using reader As Stream = File.OpenRead(StateFile)
                 Return CType(Serializer.Deserialize(reader), State)
             End Using
         End Function
 
+        Public Shared Sub Keep(ByVal state As State)
+            Directory.CreateDirectory(Path.GetDirectoryName(StateFile))
+            Using writer As Stream = File.Create(StateFile)
+                Serializer.Serialize(writer, state)
+            End Using
+        End Sub
+
         ' Lets work change the stored state and writes it back, one call at a time.
         Private Shared Function Change(Of T)(ByVal work As Func(Of State, T)) As T
             SyncLock Gate
                 Dim state As State = Stored()
                 Dim result As T = work(state)
-                Directory.CreateDirectory(Path.GetDirectoryName(StateFile))
-                Using writer As Stream = File.Create(StateFile)
-                    Serializer.Serialize(writer, state)
-                End Using
+                Keep(state)
                 Return result
             End SyncLock
         End Function

@@ -3,21 +3,19 @@ Public Module Site
     Public ReadOnly Folder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src"))
     Public ReadOnly Url As String = Environment.GetEnvironmentVariable("SITE_URL")
     Public Const Survey As String = "/mobile/CydeTec/user/survey3.aspx"
-    Private ReadOnly StateFile As String = Path.Combine(Folder, "App_Data", "service-state.xml")
-    Private ReadOnly Serializer As New Xml.Serialization.XmlSerializer(GetType(MinoLix.Web.Services.SurveyService.State))
+
+    ' The service stand-in's files, read and kept here as the site does.
+    Sub New()
+        MinoLix.Web.Services.SurveyService.SiteFolder = Folder
+    End Sub
 
     ' What the service stand-in keeps.
     Public Function State() As MinoLix.Web.Services.SurveyService.State
-        If Not File.Exists(StateFile) Then Return New MinoLix.Web.Services.SurveyService.State
-        Using reader As Stream = File.OpenRead(StateFile)
-            Return CType(Serializer.Deserialize(reader), MinoLix.Web.Services.SurveyService.State)
-        End Using
+        Return MinoLix.Web.Services.SurveyService.Stored()
     End Function
 
     Public Sub Keep(ByVal state As MinoLix.Web.Services.SurveyService.State)
-        Using writer As Stream = File.Create(StateFile)
-            Serializer.Serialize(writer, state)
-        End Using
+        MinoLix.Web.Services.SurveyService.Keep(state)
     End Sub
 
     ' Sets the user's profile, as an earlier survey step would.
