@@ -69,7 +69,7 @@ Public Partial Class mobile_CydeTec_user_survey3
             ' Any cart value of 0 or below is treated as "no cart", which skips loading saved
             ' data.
             If (Profile.CartID > 0) Then
-                CartID = Integer.Parse(CStr(Profile.CartID))
+                CartID = Profile.CartID
             Else
                 CartID = 0
             End If
