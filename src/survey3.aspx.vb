@@ -313,16 +313,13 @@ Public Partial Class mobile_CydeTec_user_survey3
 
     ' Get the list of vehicle makes from the service when a year has been selected.
     Protected Sub LoadVehicleMakeData(ByVal yearD As Integer)
-        Dim stringOutput As String = String.Empty
-        stringOutput = "yearD=" & yearD.ToString
-        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "LoadVehicleMakeData", stringOutput)
+        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "LoadVehicleMakeData", "yearD=" & yearD.ToString)
         step1Presenter.GetVehicleMakes(-1, yearD)
     End Sub
 
     ' Get the list of vehicle models from the service when a vehicle make has been selected
     Protected Sub LoadVehicleModelData(ByVal promotionID As Integer, ByVal makeID As Integer, ByVal yearID As Integer)
-        Dim stringOutput As String = String.Empty
-        stringOutput = "promotionID=" & promotionID.ToString
+        Dim stringOutput As String = "promotionID=" & promotionID.ToString
         stringOutput = stringOutput & ";makeID=" & makeID.ToString
         stringOutput = stringOutput & ";yearID=" & yearID.ToString
         Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "LoadVehicleModelData", stringOutput)
@@ -331,9 +328,7 @@ Public Partial Class mobile_CydeTec_user_survey3
 
     ' This loads the Survey Configurables
     Protected Sub LoadSurveyData(ByVal promotionID As Integer)
-        Dim stringOutput As String = String.Empty
-        stringOutput = "promotionID=" & promotionID.ToString
-        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "LoadSurveyData", stringOutput)
+        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "LoadSurveyData", "promotionID=" & promotionID.ToString)
         step1Presenter.GetSurveyConfigurables(promotionID)
     End Sub
 
@@ -487,9 +482,7 @@ Public Partial Class mobile_CydeTec_user_survey3
 
     ' Show the survey configurables that correspond to the promotion id
     Protected Sub DisplaySurveyConfigurables(ByVal configurables As System.Collections.Generic.List(Of BusinessObjects.SurveyQuestion))
-        Dim stringOutput As String = String.Empty
-        stringOutput = "configurables=" & configurables.ToString()
-        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "DisplaySurveyConfigurables", stringOutput)
+        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "DisplaySurveyConfigurables", "configurables=" & configurables.ToString())
         ' More than one question 12 in the configurables throws. None leaves the label and
         ' checklist unbound, so the page shows no factors.
         Dim surveyCheckBox As BusinessObjects.SurveyQuestion = configurables.Where(Function(x) x.Number = 12).SingleOrDefault
