@@ -312,9 +312,9 @@ Public Partial Class mobile_CydeTec_user_survey3
     End Sub
 
     ' Get the list of vehicle makes from the service when a year has been selected.
-    Protected Sub LoadVehicleMakeData(ByVal yearD As Integer)
-        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "LoadVehicleMakeData", "yearD=" & yearD.ToString)
-        step1Presenter.GetVehicleMakes(-1, yearD)
+    Protected Sub LoadVehicleMakeData(ByVal yearID As Integer)
+        Diagnostics.CurrentContext.AddTraceInfo(Me.GetType.Name, "LoadVehicleMakeData", "yearID=" & yearID.ToString)
+        step1Presenter.GetVehicleMakes(-1, yearID)
     End Sub
 
     ' Get the list of vehicle models from the service when a vehicle make has been selected
