@@ -463,17 +463,17 @@ Public Partial Class mobile_CydeTec_user_survey3
     ' Display the surveys previously selected by the user.
     Protected Sub DisplaySavedSelections(ByVal selections As BusinessObjects.Step1Values)
         'The selected items from the saved data result
-        Dim newlySelected As List(Of BusinessObjects.SurveyQuestion) = selections.Survey.Where(Function(x) x.Number = 12).ToList
-        ' Loop through each item in the check list. Look it up in the newSelected list and compare the SAP AP_ID to the savedata Answer ID
+        Dim savedSelections As List(Of BusinessObjects.SurveyQuestion) = selections.Survey.Where(Function(x) x.Number = 12).ToList
+        ' Loop through each item in the check list. Look it up in the savedSelections list and compare the SAP AP_ID to the savedata Answer ID
         For Each li As ListItem In cblFactors.Items
             ' Each checkbox value must be an integer string. The same value is parsed on save and
             ' compared on reload.
-            Dim lastAnswer As Integer = CInt(li.Value)
+            Dim itemValue As Integer = CInt(li.Value)
             ' SingleOrDefault throws if the saved data holds two question-12 entries with the same
             ' value. No match leaves the box as it was.
-            Dim newSelected As BusinessObjects.SurveyQuestion = newlySelected.Where(Function(x) x.SelectedValue = lastAnswer).SingleOrDefault
+            Dim savedSelection As BusinessObjects.SurveyQuestion = savedSelections.Where(Function(x) x.SelectedValue = itemValue).SingleOrDefault
             ' If not found, that value wasn't selected prevously, so item should not be selected
-            If Not newSelected Is Nothing Then
+            If Not savedSelection Is Nothing Then
                 ' They were selected previously
                 li.Selected = True
             End If
